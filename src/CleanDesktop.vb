@@ -1,6 +1,6 @@
 Imports DevComponents.AdvTree
 Imports System.IO
-Imports WMPCL
+Imports W10MPCL
 
 ''' <summary>
 ''' Lists the items on the current user's desktop and the shared desktop into an AdvTree. It
@@ -84,7 +84,8 @@ Public Class CleanDesktop
                 If regKey IsNot Nothing Then
                     For Each valueName As String In regKey.GetValueNames()
                         Try
-                            If valueName.Contains(<![CDATA[Desktop]]>.Value) Then
+                            ' The names are ROT13-encoded, so the filter looks for the encoded word.
+                            If valueName.Contains(<![CDATA[Qrfxgbc]]>.Value) Then
                                 Dim decryptedPath As String = Decrypter.DecryptROT13(valueName)
 
                                 If decryptedPath <> "" Then

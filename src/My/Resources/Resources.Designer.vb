@@ -44,5 +44,41 @@ Namespace My.Resources
                 resourceCulture = value
             End Set
         End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to AU Desktop Files.
+        '''</summary>
+        Friend ReadOnly Property strAllUserUnusedFile() As String
+            Get
+                Return ResourceManager.GetString("strAllUserUnusedFile", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to AU Unused Desktop Shortcuts.
+        '''</summary>
+        Friend ReadOnly Property strAllUserUnusedShortcut() As String
+            Get
+                Return ResourceManager.GetString("strAllUserUnusedShortcut", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to CU Desktop Files.
+        '''</summary>
+        Friend ReadOnly Property strCurrentUserUnusedFile() As String
+            Get
+                Return ResourceManager.GetString("strCurrentUserUnusedFile", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to CU Unused Desktop Shortcuts.
+        '''</summary>
+        Friend ReadOnly Property strCurrentUserUnusedShortcut() As String
+            Get
+                Return ResourceManager.GetString("strCurrentUserUnusedShortcut", resourceCulture)
+            End Get
+        End Property
     End Module
 End Namespace
