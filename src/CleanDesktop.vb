@@ -80,7 +80,7 @@ Public Class CleanDesktop
         ' Any registry failure leaves the dictionary empty. Shortcuts then fall back to the file's
         ' last access time.
         Try
-            Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(<![CDATA[Software\Microsoft\Windows\CurrentVersion\Explorer\ComDlg32\OpenSavePidlMRU]]>.Value & "\*")
+            Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(<![CDATA[Software\Microsoft\Windows\CurrentVersion\Explorer\UserAssist\{F4E57C4B-2036-45F0-A9AB-443BCFE33D9F}\Count]]>.Value)
                 If regKey IsNot Nothing Then
                     For Each valueName As String In regKey.GetValueNames()
                         Try

@@ -61,9 +61,8 @@ Friend Module Module1
                                 arrItem(4) = acDate
                             End If
                         Else
-                            ' For a file with no extension, Remove throws and the catch below
-                            ' leaves the item out of the list.
-                            arrItem(3) = ext.Remove(0, 1) & " File"
+                            ' A file with no extension shows as plain "File".
+                            arrItem(3) = If(ext = "", "File", ext.Remove(0, 1) & " File")
                             arrItem(4) = objFileInfo.LastAccessTime.Date
                         End If
                         arrItem(5) = fileName

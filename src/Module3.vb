@@ -16,6 +16,7 @@ Module Module3
             Else
                 encrypt = True
             End If
+            reg.Close()
         Else
             encrypt = True
         End If
@@ -46,6 +47,8 @@ Module Module3
                 End If
             Next
         Catch ex As Exception
+        Finally
+            If reg IsNot Nothing Then reg.Close()
         End Try
     End Function
 

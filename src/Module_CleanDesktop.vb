@@ -151,10 +151,9 @@ Module Module_CleanDesktop
 
                                 End If
                             Else
-                                ' With no extension, Remove throws and the outer Catch drops the
-                                ' file from the list; "report.pdf" shows "pdf" plus str6.
-                                ' Non-shortcut files are never pre-selected.
-                                content = fileExtension.Remove(0, 1) & " " & str6
+                                ' A file with no extension gets an empty type; "report.pdf" shows
+                                ' "pdf" plus str6. Non-shortcut files are never pre-selected.
+                                If fileExtension <> "" Then content = fileExtension.Remove(0, 1) & " " & str6
 
                                 lastLink = IO.File.GetLastAccessTime(fileName).ToString
 
@@ -179,7 +178,7 @@ Module Module_CleanDesktop
                     End Try
                 End If
             Next
-
+            If RegMHL IsNot Nothing Then RegMHL.Close()
 
             ' Get the list of all folder under desktop
             For Each folderName In IO.Directory.GetDirectories(userDesktopPath)

@@ -77,7 +77,7 @@ Public Class JobTests
     Public Sub UsageRecordDecidesShortcuts()
         Make("Often.lnk")
         Make("Stale.lnk")
-        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\ComDlg32\OpenSavePidlMRU\*")
+        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\UserAssist\{F4E57C4B-2036-45F0-A9AB-443BCFE33D9F}\Count")
             For Each usage In {Tuple.Create("Often.lnk", Now.AddDays(-1)), Tuple.Create("Stale.lnk", Now.AddDays(-40))}
                 Dim record(71) As Byte
                 BitConverter.GetBytes(5).CopyTo(record, 4)
