@@ -1,5 +1,5 @@
 Imports Microsoft.Win32
-Module Module3
+Module Module_DesktopLinkAccess
     ''' <summary>
     ''' Returns the last run time recorded for a desktop shortcut, matched by file name. If the
     ''' Count key is missing, nothing matches or reading fails, it returns the default Date
@@ -147,7 +147,7 @@ Module Module3
         ''' </summary>
         Public Shared Function IsChinese(ByVal letter As [Char]) As Boolean
             Try
-                If Module3.CheckChinese.IsChineseLetter(letter) OrElse Module3.CheckChinese.IsChinesePunctuator(letter) Then
+                If Module_DesktopLinkAccess.CheckChinese.IsChineseLetter(letter) OrElse Module_DesktopLinkAccess.CheckChinese.IsChinesePunctuator(letter) Then
                     Return True
                 Else
                     Return False

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports PCL
-Friend Module Module1
+Friend Module Module_ClearDesktop
     ''' <summary>
     ''' getDesktopItem must run before cleanDesktop, because it sets the two desktop paths that
     ''' cleanDesktop builds its target folders from.
