@@ -10,15 +10,15 @@ Module Module_CleanDesktop
     ''' </summary>
     Public Class CleanDesktop
         Private currentUserDesktopPath, allUsersDesktopPath As String
-        Dim str1, str2, str3, str4, str5, str6 As String
+        Dim strCurrentUser, strAllUsers, strShortcut, strNever, strFolder, strFile As String
 
         Sub New()
-            str1 = My.Resources.strCurrentUserDesktop
-            str2 = My.Resources.strAllUsers
-            str3 = My.Resources.strShortcut
-            str4 = My.Resources.strNotAccessedForLongTime
-            str5 = My.Resources.strRemaindFolder
-            str6 = My.Resources.strRemaindFile
+            strCurrentUser = My.Resources.strCurrentUserDesktop
+            strAllUsers = My.Resources.strAllUsers
+            strShortcut = My.Resources.strShortcut
+            strNever = My.Resources.strNotAccessedForLongTime
+            strFolder = My.Resources.strRemaindFolder
+            strFile = My.Resources.strRemaindFile
         End Sub
 
         ''' <summary>
@@ -28,23 +28,23 @@ Module Module_CleanDesktop
         Public Sub GetDesktopItem(ByVal AdvTreeName As AdvTree)
 
             If MultiLanguage.CurrentLanguage <> MultiLanguage.LanguageType.zhcn.ToString() Then
-                MultiLanguage.StringUpdateLangText(str1, 111)
-                MultiLanguage.StringUpdateLangText(str2, 112)
-                MultiLanguage.StringUpdateLangText(str3, 98)
-                MultiLanguage.StringUpdateLangText(str4, 151)
-                MultiLanguage.StringUpdateLangText(str5, 152)
-                MultiLanguage.StringUpdateLangText(str6, 153)
+                MultiLanguage.StringUpdateLangText(strCurrentUser, 111)
+                MultiLanguage.StringUpdateLangText(strAllUsers, 112)
+                MultiLanguage.StringUpdateLangText(strShortcut, 98)
+                MultiLanguage.StringUpdateLangText(strNever, 151)
+                MultiLanguage.StringUpdateLangText(strFolder, 152)
+                MultiLanguage.StringUpdateLangText(strFile, 153)
             End If
 
             currentUserDesktopPath = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
             allUsersDesktopPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonDesktopDirectory)
 
             If IO.Directory.Exists(currentUserDesktopPath) AndAlso Not NotCleanCurrentUserDesktop Then
-                GetUserDesktopItem(str1, currentUserDesktopPath, AdvTreeName)
+                GetUserDesktopItem(strCurrentUser, currentUserDesktopPath, AdvTreeName)
             End If
 
             If IO.Directory.Exists(allUsersDesktopPath) AndAlso Not NotCleanAllUserDesktop Then
-                GetUserDesktopItem(str2, allUsersDesktopPath, AdvTreeName)
+                GetUserDesktopItem(strAllUsers, allUsersDesktopPath, AdvTreeName)
             End If
         End Sub
 
@@ -84,7 +84,7 @@ Module Module_CleanDesktop
                             fileExtension = IO.Path.GetExtension(fileName)
 
                             If fileExtension <> "" AndAlso fileExtension.ToLower = My.Resources.strShortcutExtension Then
-                                content = str3
+                                content = strShortcut
 
                                 If RegMHL IsNot Nothing Then
                                     For Each regMHLValue In RegMHL.GetValueNames
@@ -112,9 +112,9 @@ Module Module_CleanDesktop
 
                                                             ' The match is on formatted text, so it depends on
                                                             ' the current culture's date format. This value
-                                                            ' shows str4 and never pre-selects by date.
+                                                            ' shows strNever and never pre-selects by date.
                                                             If lastAccess.ToString = "1601-1-1 11:00:00" Then
-                                                                lastLink = str4
+                                                                lastLink = strNever
                                                             Else
                                                                 lastLink = lastAccess.ToString
 
@@ -152,8 +152,8 @@ Module Module_CleanDesktop
                                 End If
                             Else
                                 ' A file with no extension gets an empty type; "report.pdf" shows
-                                ' "pdf" plus str6. Non-shortcut files are never pre-selected.
-                                If fileExtension <> "" Then content = fileExtension.Remove(0, 1) & " " & str6
+                                ' "pdf" plus strFile. Non-shortcut files are never pre-selected.
+                                If fileExtension <> "" Then content = fileExtension.Remove(0, 1) & " " & strFile
 
                                 lastLink = IO.File.GetLastAccessTime(fileName).ToString
 
@@ -205,7 +205,7 @@ Module Module_CleanDesktop
                             filesize_icontext_ = FormatUnit.FormatBytes(fileSizeBytes_)(0) & " " & FormatUnit.FormatBytes(fileSizeBytes_)(1)
                         End If
 
-                        content_ = str5
+                        content_ = strFolder
                         hitcount_ = 0
                         folderfilename = folderName
 
@@ -270,24 +270,24 @@ Module Module_CleanDesktop
                     Select Case strCBLVitem_Path
                         Case ""
                         Case Else
-                            ' Shortcuts go to the shortcut folder; folders (str5) and all other
-                            ' files go to the file folder. A user cell other than str1 means the
-                            ' all-users desktop.
+                            ' Shortcuts go to the shortcut folder; folders (strFolder) and all
+                            ' other files go to the file folder. A user cell other than
+                            ' strCurrentUser means the all-users desktop.
                             Select Case strCBLVitem_Type
-                                Case str3
-                                    If strCBLVitem_User = str1 Then
+                                Case strShortcut
+                                    If strCBLVitem_User = strCurrentUser Then
                                         FileOperate.ShellMove(strCBLVitem_Path, CUUnusedShortcutDest, True, True)
                                     Else
                                         FileOperate.ShellMove(strCBLVitem_Path, AUUnusedShortcutDest, True, True)
                                     End If
-                                Case str5
-                                    If strCBLVitem_User = str1 Then
+                                Case strFolder
+                                    If strCBLVitem_User = strCurrentUser Then
                                         FileOperate.ShellMove(strCBLVitem_Path, CUUnusedFileDest, True, True)
                                     Else
                                         FileOperate.ShellMove(strCBLVitem_Path, AUUnusedFileDest, True, True)
                                     End If
                                 Case Else
-                                    If strCBLVitem_User = str1 Then
+                                    If strCBLVitem_User = strCurrentUser Then
                                         FileOperate.ShellMove(strCBLVitem_Path, CUUnusedFileDest, True, True)
                                     Else
                                         FileOperate.ShellMove(strCBLVitem_Path, AUUnusedFileDest, True, True)

@@ -7,10 +7,10 @@ Imports W10MPCL
 ''' all-users ones.
 ''' </summary>
 Module Module_Options
-    Dim str1 As String = My.Resources.strCurrentUserUnusedShortcut
-    Dim str2 As String = My.Resources.strAllUserUnusedShortcut
-    Dim str3 As String = My.Resources.strCurrentUserUnusedFile
-    Dim str4 As String = My.Resources.strAllUserUnusedFile
+    Dim strCurrentUserUnusedShortcut As String = My.Resources.strCurrentUserUnusedShortcut
+    Dim strAllUserUnusedShortcut As String = My.Resources.strAllUserUnusedShortcut
+    Dim strCurrentUserUnusedFile As String = My.Resources.strCurrentUserUnusedFile
+    Dim strAllUserUnusedFile As String = My.Resources.strAllUserUnusedFile
 
     Public configKeyName As String = SoftwareInfo.SubProgramRegistryConfigKey
 
@@ -23,9 +23,9 @@ Module Module_Options
             ' For languages other than zhcn, the resource default first goes through text 154. It
             ' is then passed as the fallback for the registry read.
             If MultiLanguage.CurrentLanguage <> MultiLanguage.LanguageType.zhcn.ToString() Then
-                MultiLanguage.StringUpdateLangText(str1, 154)
+                MultiLanguage.StringUpdateLangText(strCurrentUserUnusedShortcut, 154)
             End If
-            Return OperateRegistry.REG_SZ_GetValue(Registry.CurrentUser, configKeyName, NameOf(CUUnusedShortcutCaption), str1)
+            Return OperateRegistry.REG_SZ_GetValue(Registry.CurrentUser, configKeyName, NameOf(CUUnusedShortcutCaption), strCurrentUserUnusedShortcut)
         End Get
         Set(value As String)
             OperateRegistry.REG_SZ_SetValue(Registry.CurrentUser, configKeyName, NameOf(CUUnusedShortcutCaption), value, False)
@@ -35,9 +35,9 @@ Module Module_Options
     Public Property AUUnusedShortcutCaption As String
         Get
             If MultiLanguage.CurrentLanguage <> MultiLanguage.LanguageType.zhcn.ToString() Then
-                MultiLanguage.StringUpdateLangText(str2, 155)
+                MultiLanguage.StringUpdateLangText(strAllUserUnusedShortcut, 155)
             End If
-            Return OperateRegistry.REG_SZ_GetValue(Registry.CurrentUser, configKeyName, NameOf(AUUnusedShortcutCaption), str2)
+            Return OperateRegistry.REG_SZ_GetValue(Registry.CurrentUser, configKeyName, NameOf(AUUnusedShortcutCaption), strAllUserUnusedShortcut)
         End Get
         Set(value As String)
             OperateRegistry.REG_SZ_SetValue(Registry.CurrentUser, configKeyName, NameOf(AUUnusedShortcutCaption), value, False)
@@ -50,11 +50,11 @@ Module Module_Options
             ' propagating.
             Try
                 If MultiLanguage.CurrentLanguage <> MultiLanguage.LanguageType.zhcn.ToString() Then
-                    MultiLanguage.StringUpdateLangText(str3, 156)
+                    MultiLanguage.StringUpdateLangText(strCurrentUserUnusedFile, 156)
                 End If
-                Return OperateRegistry.REG_SZ_GetValue(Registry.CurrentUser, configKeyName, NameOf(CUUnusedFileCaption), str3)
+                Return OperateRegistry.REG_SZ_GetValue(Registry.CurrentUser, configKeyName, NameOf(CUUnusedFileCaption), strCurrentUserUnusedFile)
             Catch ex As Exception
-                Return str3
+                Return strCurrentUserUnusedFile
             End Try
 
         End Get
@@ -67,11 +67,11 @@ Module Module_Options
         Get
             Try
                 If MultiLanguage.CurrentLanguage <> MultiLanguage.LanguageType.zhcn.ToString() Then
-                    MultiLanguage.StringUpdateLangText(str4, 157)
+                    MultiLanguage.StringUpdateLangText(strAllUserUnusedFile, 157)
                 End If
-                Return OperateRegistry.REG_SZ_GetValue(Registry.CurrentUser, configKeyName, NameOf(AUUnusedFileCaption), str4)
+                Return OperateRegistry.REG_SZ_GetValue(Registry.CurrentUser, configKeyName, NameOf(AUUnusedFileCaption), strAllUserUnusedFile)
             Catch ex As Exception
-                Return str4
+                Return strAllUserUnusedFile
             End Try
 
         End Get
