@@ -193,7 +193,6 @@ Public Class CleanDesktop
                 Dim txtType As String = ""
                 Dim dateAccessed As DateTime = Nothing
                 Dim clickCount As Object = ""
-                Dim lnkPathLate As String = ""
                 txtDisplayName = Path.GetFileNameWithoutExtension(i)
                 ' The archive folders themselves are left out, so they are never listed or moved
                 ' into themselves.
@@ -202,7 +201,6 @@ Public Class CleanDesktop
                     txtSize = FormatUnit.ConvertBytesToNumberAndUnitSize(sizeValues)
                     txtType = strFolder
                     clickCount = ""
-                    lnkPathLate = i
                     Dim tree As Node = New Node(txtDisplayName)
                     ' Folders have no click count, so only the age rule can check them.
                     dateAccessed = Directory.GetLastAccessTime(i)
@@ -215,7 +213,7 @@ Public Class CleanDesktop
                     tree.Cells.Add(New Cell(txtType))
                     tree.Cells.Add(New Cell(If(dateAccessed = Nothing, "", dateAccessed.ToString)))
                     tree.Cells.Add(New Cell(CStr(clickCount)))
-                    tree.Cells.Add(New Cell(lnkPathLate))
+                    tree.Cells.Add(New Cell(i))
                     tree.Cells.Add(New Cell(sizeValues.ToString))
                     tree.CheckBoxVisible = True
                     FormSetting.SetAdvTreeNodeHeightFromContext(tree)
@@ -245,9 +243,9 @@ Public Class CleanDesktop
                 tree.EnsureVisible()
                 Application.DoEvents()
                 ' Any value other than strCurrentUser is treated as the shared desktop.
-                Dim userItemBelongsTo As String = Convert.ToString(tree.Cells(1).Text) '该项目所属用户
-                Dim originalPath As String = Convert.ToString(tree.Cells(6).Text) '原项目所在路径
-                Dim fileExtensionType As String = Convert.ToString(tree.Cells(3).Text) '该项目的类型，可直接由该进行判断，同时不在根据文件扩展名判断，减少IO次数
+                Dim userItemBelongsTo As String = tree.Cells(1).Text '该项目所属用户
+                Dim originalPath As String = tree.Cells(6).Text '原项目所在路径
+                Dim fileExtensionType As String = tree.Cells(3).Text '该项目的类型，可直接由该进行判断，同时不在根据文件扩展名判断，减少IO次数
                 If originalPath <> "" Then
                     ' File types read "<ext> " & strFile, so they never equal strShortcut or
                     ' strFolder and fall to Case Else. Folders and files share the unused-file
@@ -307,11 +305,11 @@ Public Class CleanDesktop
             If tree.Checked Then
                 tree.EnsureVisible()
                 Application.DoEvents()
-                Dim originalPath As String = Convert.ToString(tree.Cells(6).Text)
+                Dim originalPath As String = tree.Cells(6).Text
                 ' Skips a checked category folder so it is not moved into itself. This is an exact
                 ' string match against the paths built above.
                 If folderList.Contains(originalPath) Then Continue For
-                Dim fileExtensionType As String = Convert.ToString(tree.Cells(3).Text)
+                Dim fileExtensionType As String = tree.Cells(3).Text
 
                 Dim targetDir As String = ""
                 If fileExtensionType = strShortcut Then

@@ -49,7 +49,7 @@ Module Module_CleanDesktop
         End Sub
 
         Private Sub GetUserDesktopItem(ByVal User As String, ByVal UserPath As String, ByVal AdvTreeName As AdvTree)
-            Dim fileName, userDesktopPath, item_name, filesize_icontext, content, lastLink, fileExtension As String
+            Dim fileName, item_name, filesize_icontext, content, lastLink, fileExtension As String
             Dim hitcount As Integer = Nothing
             Dim fileSizeBytes As Long = 0
             Dim RegMHL As RegistryKey
@@ -57,9 +57,8 @@ Module Module_CleanDesktop
             ' May be Nothing when the key is missing. Shortcuts then get no click data, show the
             ' file access time and are never pre-selected.
             RegMHL = Registry.CurrentUser.OpenSubKey(SoftwareInfo.USERASSISTRegistryRootKey)
-            userDesktopPath = UserPath
 
-            For Each fileName In IO.Directory.GetFiles(userDesktopPath)
+            For Each fileName In IO.Directory.GetFiles(UserPath)
                 If IO.Path.GetFileName(fileName).ToLower <> My.Resources.strDesktopINIFile.ToLower Then
                     Try
                         ' These variables live outside the loop, so they are reset per file to
@@ -181,14 +180,12 @@ Module Module_CleanDesktop
             If RegMHL IsNot Nothing Then RegMHL.Close()
 
             ' Get the list of all folder under desktop
-            For Each folderName In IO.Directory.GetDirectories(userDesktopPath)
+            For Each folderName In IO.Directory.GetDirectories(UserPath)
                 Try
                     Dim filename_ As String = ""
                     Dim filesize_icontext_ As String = ""
                     Dim content_ As String = ""
-                    Dim lastLink_ As String = ""
                     Dim hitcount_ As Integer = Nothing
-                    Dim folderfilename As String = ""
                     Dim outPutDate As String = ""
                     Dim fileSizeBytes_ As Long = 0
 
@@ -207,7 +204,6 @@ Module Module_CleanDesktop
 
                         content_ = strFolder
                         hitcount_ = 0
-                        folderfilename = folderName
 
                         Dim clsnode = New DevComponents.AdvTree.Node(filename_)
 
@@ -227,7 +223,7 @@ Module Module_CleanDesktop
                         clsnode.Cells.Add(New DevComponents.AdvTree.Cell(content_))
                         clsnode.Cells.Add(New DevComponents.AdvTree.Cell(outPutDate))
                         clsnode.Cells.Add(New DevComponents.AdvTree.Cell(hitcount_.ToString))
-                        clsnode.Cells.Add(New DevComponents.AdvTree.Cell(folderfilename))
+                        clsnode.Cells.Add(New DevComponents.AdvTree.Cell(folderName))
                         clsnode.Cells.Add(New DevComponents.AdvTree.Cell(fileSizeBytes_.ToString))
 
                         clsnode.CheckBoxVisible = True
@@ -256,17 +252,16 @@ Module Module_CleanDesktop
             Dim strCBLVitem_Path, strCBLVitem_Type, strCBLVitem_User As String
 
             ' Nodes are not removed, so moved items stay in the tree until it is refilled.
-            For Each clsnode As DevComponents.AdvTree.Node In AdvTreeName.Nodes()
-                Dim CBLVitem As Node = clsnode
+            For Each CBLVitem As Node In AdvTreeName.Nodes()
 
                 If CBLVitem.Checked = True Then
 
                     CBLVitem.EnsureVisible()
                     Application.DoEvents()
 
-                    strCBLVitem_User = System.Convert.ToString(CBLVitem.Cells(1).Text)
-                    strCBLVitem_Path = System.Convert.ToString(CBLVitem.Cells(6).Text)
-                    strCBLVitem_Type = System.Convert.ToString(CBLVitem.Cells(3).Text)
+                    strCBLVitem_User = CBLVitem.Cells(1).Text
+                    strCBLVitem_Path = CBLVitem.Cells(6).Text
+                    strCBLVitem_Type = CBLVitem.Cells(3).Text
                     Select Case strCBLVitem_Path
                         Case ""
                         Case Else

@@ -32,7 +32,7 @@ Friend Module Module_ClearDesktop
             End Try
         End Function
         Public Sub getDesktopItem(ByVal listViewName As ListView, ByVal imageListName As ImageList)
-            currentUserDesktopPath = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory).ToString
+            currentUserDesktopPath = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
             ' Goes two levels up from the user's desktop, so C:\Users\<user>\Desktop gives
             ' C:\Users\All Users\Desktop.
             allUsersDesktopPath = IO.Directory.GetParent(IO.Directory.GetParent(currentUserDesktopPath).ToString).ToString & "\All Users\Desktop"

@@ -23,8 +23,6 @@ Module Module_DesktopLinkAccess
 
         reg = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\UserAssist\{75048700-EF1F-11D0-9888-006097DEACF9}\Count")
         Dim s As String
-        Dim byt() As Byte
-        Dim byt1() As Byte
         Try
             For Each s In reg.GetValueNames
                 If encrypt = True Then
@@ -33,15 +31,13 @@ Module Module_DesktopLinkAccess
                         ' An entry matches only when the text after the prefix equals the bare
                         ' link name, ignoring case. The first match wins.
                         If decrypt(s).Replace("UEME_RUNPATH:", "").ToLower = linkName.ToLower Then
-                            byt = reg.GetValue(s, "")
-                            Return getDate(byt)
+                            Return getDate(reg.GetValue(s, ""))
                         End If
                     End If
                 Else
                     If InStr(s, "UEME_RUNPATH") > 0 And InStr(s, "lnk") > 0 Then
                         If s.Replace("UEME_RUNPATH:", "").ToLower = linkName.ToLower Then
-                            byt1 = reg.GetValue(s, "")
-                            Return getDate(byt1)
+                            Return getDate(reg.GetValue(s, ""))
                         End If
                     End If
                 End If
