@@ -16,23 +16,23 @@ Public Class CleanDesktop
     ''' strCurrentUser, strShortcut and strFolder, so they must not change between listing and
     ''' moving.
     ''' </summary>
-    Dim strCurrentUser As String = <![CDATA[current_user]]>.Value '当前用户显示文本
-    Dim strAllUsers As String = <![CDATA[all_users]]>.Value '所有用户显示文本
-    Dim strShortcut As String = <![CDATA[shortcut]]>.Value '快捷方式显示文本
-    Dim strNever As String = <![CDATA[never]]>.Value '从不显示文本
-    Dim strFolder As String = <![CDATA[folder]]>.Value '文件夹显示文本
-    Dim strFile As String = <![CDATA[file]]>.Value '文件显示文本
+    Dim strCurrentUser As String = "current_user" '当前用户显示文本
+    Dim strAllUsers As String = "all_users" '所有用户显示文本
+    Dim strShortcut As String = "shortcut" '快捷方式显示文本
+    Dim strNever As String = "never" '从不显示文本
+    Dim strFolder As String = "folder" '文件夹显示文本
+    Dim strFile As String = "file" '文件显示文本
     ''' <summary>
     ''' Names of the category folders that MoveDesktopByType creates on the current user's desktop.
     ''' </summary>
-    Dim folderShortcuts As String = <![CDATA[01 Shortcuts]]>.Value
-    Dim folderFolders As String = <![CDATA[02 Folders]]>.Value
-    Dim folderDocuments As String = <![CDATA[03 Documents]]>.Value
-    Dim folderVideos As String = <![CDATA[04 Videos]]>.Value
-    Dim folderAudios As String = <![CDATA[05 Audios]]>.Value
-    Dim folderCompressed As String = <![CDATA[06 Compressed]]>.Value
-    Dim folderPictures As String = <![CDATA[07 Pictures]]>.Value
-    Dim folderOthers As String = <![CDATA[08 Others]]>.Value
+    Dim folderShortcuts As String = "01 Shortcuts"
+    Dim folderFolders As String = "02 Folders"
+    Dim folderDocuments As String = "03 Documents"
+    Dim folderVideos As String = "04 Videos"
+    Dim folderAudios As String = "05 Audios"
+    Dim folderCompressed As String = "06 Compressed"
+    Dim folderPictures As String = "07 Pictures"
+    Dim folderOthers As String = "08 Others"
 
     ''' <summary>
     ''' 获取桌面项目
@@ -80,12 +80,12 @@ Public Class CleanDesktop
         ' Any registry failure leaves the dictionary empty. Shortcuts then fall back to the file's
         ' last access time.
         Try
-            Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(<![CDATA[Software\Microsoft\Windows\CurrentVersion\Explorer\UserAssist\{F4E57C4B-2036-45F0-A9AB-443BCFE33D9F}\Count]]>.Value)
+            Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\UserAssist\{F4E57C4B-2036-45F0-A9AB-443BCFE33D9F}\Count")
                 If regKey IsNot Nothing Then
                     For Each valueName As String In regKey.GetValueNames()
                         Try
                             ' The names are ROT13-encoded, so the filter looks for the encoded word.
-                            If valueName.Contains(<![CDATA[Qrfxgbc]]>.Value) Then
+                            If valueName.Contains("Qrfxgbc") Then
                                 Dim decryptedPath As String = Decrypter.DecryptROT13(valueName)
 
                                 If decryptedPath <> "" Then
@@ -113,7 +113,7 @@ Public Class CleanDesktop
 
         For Each i As String In IO.Directory.GetFiles(UserPath) '经测试，当有Windows访问受限的文件时，该语句无法获取其后面的文件，故在循环前先获取所有项目（感觉有点锅扣子，如果短时间内桌面文件加载时会显示加载过程的，实际执行时只有几百个文件到加载完毕至多1秒左右，可以接受，而一次获取所有文件会远快于一个一个获取）
             ' Compared in lower case, so desktop.ini is skipped whatever its casing.
-            If System.IO.Path.GetFileName(i).ToLower <> <![CDATA[desktop.ini]]>.Value Then
+            If System.IO.Path.GetFileName(i).ToLower <> "desktop.ini" Then
                 Try
                     Dim txtDisplayName As String = ""
                     Dim txtSize As String = ""
@@ -137,7 +137,7 @@ Public Class CleanDesktop
                         Catch ex As Exception
                         End Try
                         fileExtension = System.IO.Path.GetExtension(i)
-                        If fileExtension <> "" AndAlso fileExtension.ToLower = <![CDATA[.lnk]]>.Value Then
+                        If fileExtension <> "" AndAlso fileExtension.ToLower = ".lnk" Then
                             txtType = strShortcut
                             clickCount = 0
                             Dim lnkPath As String = i.Trim
@@ -151,7 +151,7 @@ Public Class CleanDesktop
                             ' Drops the leading dot, so "a.txt" shows as "txt " & strFile. A file
                             ' without an extension gets an empty type and lands in Case Else when
                             ' moved.
-                            If fileExtension <> "" Then txtType = fileExtension.Remove(0, 1) & <![CDATA[ ]]>.Value & strFile
+                            If fileExtension <> "" Then txtType = fileExtension.Remove(0, 1) & " " & strFile
                             dateAccessed = IO.File.GetLastAccessTime(i)
                             clickCount = ""
                         End If
@@ -232,10 +232,10 @@ Public Class CleanDesktop
     ''' </summary>
     Public Sub MoveDesktop(ByVal AdvTreeName As AdvTree)
         ' Each desktop's items go into that desktop's own archive folders.
-        Dim currentUserUnusedShortcutPath As String = currentUserDesktopPath & <![CDATA[\]]>.Value & CUUnusedShortcutCaption
-        Dim allUserUnusedShortcutPath As String = allUsersDesktopPath & <![CDATA[\]]>.Value & AUUnusedShortcutCaption
-        Dim currentUserUnusedFilePath As String = currentUserDesktopPath & <![CDATA[\]]>.Value & CUUnusedFileCaption
-        Dim allUserUnusedFilePath As String = allUsersDesktopPath & <![CDATA[\]]>.Value & AUUnusedFileCaption
+        Dim currentUserUnusedShortcutPath As String = currentUserDesktopPath & "\" & CUUnusedShortcutCaption
+        Dim allUserUnusedShortcutPath As String = allUsersDesktopPath & "\" & AUUnusedShortcutCaption
+        Dim currentUserUnusedFilePath As String = currentUserDesktopPath & "\" & CUUnusedFileCaption
+        Dim allUserUnusedFilePath As String = allUsersDesktopPath & "\" & AUUnusedFileCaption
 
         For Each tree As Node In AdvTreeName.Nodes
             If tree.Checked Then '默认只能检查勾选的项目
