@@ -128,7 +128,7 @@ Public Class CleanDesktop
                     Dim sizeValues As Long = 0
                     txtDisplayName = IO.Path.GetFileNameWithoutExtension(i)
                     If txtDisplayName <> "" Then
-                        Dim tree As Node = New Node(txtDisplayName)
+                        Dim node As Node = New Node(txtDisplayName)
                         Try
                             ' If the size cannot be read, the size stays 0 and its text stays
                             ' empty, but the item is still listed.
@@ -160,26 +160,26 @@ Public Class CleanDesktop
                         ' DaysChecked = 30, an item accessed 31 days and 2 hours before midnight
                         ' is checked. One accessed exactly 30 days before midnight is not.
                         If dateAccessed <> Nothing AndAlso Now.Date.Subtract(dateAccessed) > TimeSpan.FromDays(DaysChecked) Then 'dateAccessed为Nothing的可能是删除快速进入中的文件，不勾选（在注册表中的只记录了访问时间，访问次数，未记录文件大小，故直接获取文件大小进行判断）
-                            tree.Checked = True
+                            node.Checked = True
                         End If
                         ' Either rule can check a node, and neither one unchecks it.
                         If IsNumeric(clickCount) AndAlso clickCount < HitCounts Then
-                            tree.Checked = True
+                            node.Checked = True
                         End If
-                        tree.Image = MyClsIcon.GetFileFolderDefaultImage(i, MyClsIcon.IconSize.Small)
+                        node.Image = MyClsIcon.GetFileFolderDefaultImage(i, MyClsIcon.IconSize.Small)
                         ' The order of the cells is fixed. The move methods read index 1 as the
                         ' user, 3 as the type and 6 as the path.
-                        tree.Cells.Add(New Cell(User))
-                        tree.Cells.Add(New Cell(txtSize))
-                        tree.Cells.Add(New Cell(txtType))
-                        tree.Cells.Add(New Cell(If(dateAccessed = Nothing, "", dateAccessed.ToString)))
-                        tree.Cells.Add(New Cell(CStr(clickCount)))
-                        tree.Cells.Add(New Cell(i))
+                        node.Cells.Add(New Cell(User))
+                        node.Cells.Add(New Cell(txtSize))
+                        node.Cells.Add(New Cell(txtType))
+                        node.Cells.Add(New Cell(If(dateAccessed = Nothing, "", dateAccessed.ToString)))
+                        node.Cells.Add(New Cell(CStr(clickCount)))
+                        node.Cells.Add(New Cell(i))
                         ' The unformatted byte count, kept beside the formatted size text.
-                        tree.Cells.Add(New Cell(sizeValues.ToString))
-                        tree.CheckBoxVisible = True
-                        FormSetting.SetAdvTreeNodeHeightFromContext(tree)
-                        AdvTreeName.Nodes.Add(tree)
+                        node.Cells.Add(New Cell(sizeValues.ToString))
+                        node.CheckBoxVisible = True
+                        FormSetting.SetAdvTreeNodeHeightFromContext(node)
+                        AdvTreeName.Nodes.Add(node)
                     End If
                 Catch ex As Exception '隐藏文件
                 End Try
@@ -201,23 +201,23 @@ Public Class CleanDesktop
                     txtSize = FormatUnit.ConvertBytesToNumberAndUnitSize(sizeValues)
                     txtType = strFolder
                     clickCount = ""
-                    Dim tree As Node = New Node(txtDisplayName)
+                    Dim node As Node = New Node(txtDisplayName)
                     ' Folders have no click count, so only the age rule can check them.
                     dateAccessed = Directory.GetLastAccessTime(i)
                     If dateAccessed <> Nothing AndAlso Now.Date.Subtract(dateAccessed) > TimeSpan.FromDays(DaysChecked) Then
-                        tree.Checked = True
+                        node.Checked = True
                     End If
-                    tree.Image = MyClsIcon.GetFileFolderDefaultImage(i, MyClsIcon.IconSize.Small)
-                    tree.Cells.Add(New Cell(User))
-                    tree.Cells.Add(New Cell(txtSize))
-                    tree.Cells.Add(New Cell(txtType))
-                    tree.Cells.Add(New Cell(If(dateAccessed = Nothing, "", dateAccessed.ToString)))
-                    tree.Cells.Add(New Cell(CStr(clickCount)))
-                    tree.Cells.Add(New Cell(i))
-                    tree.Cells.Add(New Cell(sizeValues.ToString))
-                    tree.CheckBoxVisible = True
-                    FormSetting.SetAdvTreeNodeHeightFromContext(tree)
-                    AdvTreeName.Nodes.Add(tree)
+                    node.Image = MyClsIcon.GetFileFolderDefaultImage(i, MyClsIcon.IconSize.Small)
+                    node.Cells.Add(New Cell(User))
+                    node.Cells.Add(New Cell(txtSize))
+                    node.Cells.Add(New Cell(txtType))
+                    node.Cells.Add(New Cell(If(dateAccessed = Nothing, "", dateAccessed.ToString)))
+                    node.Cells.Add(New Cell(CStr(clickCount)))
+                    node.Cells.Add(New Cell(i))
+                    node.Cells.Add(New Cell(sizeValues.ToString))
+                    node.CheckBoxVisible = True
+                    FormSetting.SetAdvTreeNodeHeightFromContext(node)
+                    AdvTreeName.Nodes.Add(node)
                 End If
             Catch ex As Exception '隐藏文件夹
             End Try
@@ -237,15 +237,15 @@ Public Class CleanDesktop
         Dim currentUserUnusedFilePath As String = currentUserDesktopPath & "\" & CUUnusedFileCaption
         Dim allUserUnusedFilePath As String = allUsersDesktopPath & "\" & AUUnusedFileCaption
 
-        For Each tree As Node In AdvTreeName.Nodes
-            If tree.Checked Then '默认只能检查勾选的项目
+        For Each node As Node In AdvTreeName.Nodes
+            If node.Checked Then '默认只能检查勾选的项目
                 ' Scrolls to and repaints the current item before the move blocks the UI.
-                tree.EnsureVisible()
+                node.EnsureVisible()
                 Application.DoEvents()
                 ' Any value other than strCurrentUser is treated as the shared desktop.
-                Dim userItemBelongsTo As String = tree.Cells(1).Text '该项目所属用户
-                Dim originalPath As String = tree.Cells(6).Text '原项目所在路径
-                Dim fileExtensionType As String = tree.Cells(3).Text '该项目的类型，可直接由该进行判断，同时不在根据文件扩展名判断，减少IO次数
+                Dim userItemBelongsTo As String = node.Cells(1).Text '该项目所属用户
+                Dim originalPath As String = node.Cells(6).Text '原项目所在路径
+                Dim fileExtensionType As String = node.Cells(3).Text '该项目的类型，可直接由该进行判断，同时不在根据文件扩展名判断，减少IO次数
                 If originalPath <> "" Then
                     ' File types read "<ext> " & strFile, so they never equal strShortcut or
                     ' strFolder and fall to Case Else. Folders and files share the unused-file
@@ -301,15 +301,15 @@ Public Class CleanDesktop
         System.IO.Path.Combine(currentUserDesktopPath, folderOthers)
     }
 
-        For Each tree As Node In AdvTreeName.Nodes
-            If tree.Checked Then
-                tree.EnsureVisible()
+        For Each node As Node In AdvTreeName.Nodes
+            If node.Checked Then
+                node.EnsureVisible()
                 Application.DoEvents()
-                Dim originalPath As String = tree.Cells(6).Text
+                Dim originalPath As String = node.Cells(6).Text
                 ' Skips a checked category folder so it is not moved into itself. This is an exact
                 ' string match against the paths built above.
                 If folderList.Contains(originalPath) Then Continue For
-                Dim fileExtensionType As String = tree.Cells(3).Text
+                Dim fileExtensionType As String = node.Cells(3).Text
 
                 Dim targetDir As String = ""
                 If fileExtensionType = strShortcut Then
