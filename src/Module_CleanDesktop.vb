@@ -52,11 +52,11 @@ Module Module_CleanDesktop
             Dim fileName, item_name, filesize_icontext, content, lastLink, fileExtension As String
             Dim hitcount As Integer = Nothing
             Dim fileSizeBytes As Long = 0
-            Dim RegMHL As RegistryKey
+            Dim RegUserAssist As RegistryKey
 
             ' May be Nothing when the key is missing. Shortcuts then get no click data, show the
             ' file access time and are never pre-selected.
-            RegMHL = Registry.CurrentUser.OpenSubKey(SoftwareInfo.USERASSISTRegistryRootKey)
+            RegUserAssist = Registry.CurrentUser.OpenSubKey(SoftwareInfo.USERASSISTRegistryRootKey)
 
             For Each fileName In IO.Directory.GetFiles(UserPath)
                 If IO.Path.GetFileName(fileName).ToLower <> My.Resources.strDesktopINIFile.ToLower Then
@@ -85,26 +85,26 @@ Module Module_CleanDesktop
                             If fileExtension <> "" AndAlso fileExtension.ToLower = My.Resources.strShortcutExtension Then
                                 content = strShortcut
 
-                                If RegMHL IsNot Nothing Then
-                                    For Each regMHLValue In RegMHL.GetValueNames
+                                If RegUserAssist IsNot Nothing Then
+                                    For Each regUserAssistValue In RegUserAssist.GetValueNames
                                         ' A failing value is skipped and the search continues with
                                         ' the next one.
                                         Try
                                             Dim registryFileName As String
 
-                                            If regMHLValue.Contains(My.Resources.strRegValueContent) Then
+                                            If regUserAssistValue.Contains(My.Resources.strRegValueContent) Then
                                                 ' Only value names containing strRegValueContent are
                                                 ' decoded; the result must equal the shortcut's full
                                                 ' path, ignoring case.
-                                                registryFileName = Decrypter.DecryptROT13(regMHLValue)
+                                                registryFileName = Decrypter.DecryptROT13(regUserAssistValue)
 
                                                 If registryFileName <> "" AndAlso registryFileName.ToLower = fileName.ToLower Then
 
-                                                    Dim regDwordValue = CType(RegMHL.GetValue(regMHLValue, Nothing), Byte())
+                                                    Dim regBinaryValue = CType(RegUserAssist.GetValue(regUserAssistValue, Nothing), Byte())
 
                                                     'Get the last access time and hit count of the shortcut
-                                                    If regDwordValue IsNot Nothing Then
-                                                        Dim lastAccess As Date = Decrypter.GetDateBy72Bytes(regDwordValue)
+                                                    If regBinaryValue IsNot Nothing Then
+                                                        Dim lastAccess As Date = Decrypter.GetDateBy72Bytes(regBinaryValue)
                                                         ' A default Date gives no usable time, so the date
                                                         ' column falls back to the file access time below.
                                                         If lastAccess <> Nothing Then
@@ -129,7 +129,7 @@ Module Module_CleanDesktop
                                                         ' The click test runs even without a usable date.
                                                         ' Either test can check the node, and nothing here
                                                         ' unchecks it.
-                                                        hitcount = Decrypter.GetClickCountBy72Bytes(regDwordValue)
+                                                        hitcount = Decrypter.GetClickCountBy72Bytes(regBinaryValue)
 
                                                         If hitcount < HitCounts Then
                                                             clsnode.Checked = True
@@ -177,7 +177,7 @@ Module Module_CleanDesktop
                     End Try
                 End If
             Next
-            If RegMHL IsNot Nothing Then RegMHL.Close()
+            If RegUserAssist IsNot Nothing Then RegUserAssist.Close()
 
             ' Get the list of all folder under desktop
             For Each folderName In IO.Directory.GetDirectories(UserPath)
